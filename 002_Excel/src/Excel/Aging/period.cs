@@ -1,0 +1,11 @@
+using System;
+
+namespace Excel.Aging
+{
+    public class period
+    {
+        public int seq { get; set; }
+        public int iperid { get; set; }
+        public String vperiod { get; set; }
+    }
+}

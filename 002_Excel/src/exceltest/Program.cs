@@ -1,0 +1,24 @@
+using System;
+using Syncfusion.XlsIO;
+
+namespace ExcelTest {
+    class Program {
+        static void Main(string[] args) {
+            var engine = new ExcelEngine();
+            var application = engine.Excel;
+            // Relative path, so the file is looked up in the working directory.
+            var workbook = application.Workbooks.OpenReadOnly("comment.xlsx");
+            var worksheet = workbook.ActiveSheet;
+
+            foreach (ICommentShape comment in worksheet.Comments) {
+                // Row and Column are the note's anchor cell, so Range[row, column] yields that
+                // single cell even when the variable name suggests a merged block.
+                var mergedRange = worksheet.Range[comment.Row, comment.Column];
+                Console.WriteLine($"Cell {mergedRange.AddressLocal} - actual comment: {comment.Text} - expected: {mergedRange.Number}");
+            }
+            Console.WriteLine();
+            Console.WriteLine("Press any key to continue...");
+            Console.ReadKey();
+        }
+    }
+}
