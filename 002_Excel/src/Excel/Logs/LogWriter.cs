@@ -36,7 +36,7 @@ namespace Excel.Logs
         }
         public static string GetLogPath()
         {
-            string logPath = Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase).Replace("file:\\", "");
+            string logPath = Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase).Replace("file:\\", "").Replace("file:", "");
             logPath += @"\logs";
             if (!Directory.Exists(logPath))
             {
