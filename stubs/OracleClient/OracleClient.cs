@@ -71,11 +71,17 @@ namespace System.Data.OracleClient
                 return command.ExecuteScalar();
         }
 
-        // The rows are not kept: the reader says only whether there were any, and leaves the connection free.
         public OracleDataReader ExecuteReader()
         {
+            return ExecuteReader(CommandBehavior.Default);
+        }
+
+        // The rows are not kept: the reader says only whether there were any, and leaves the connection free,
+        // or with CommandBehavior.CloseConnection closed.
+        public OracleDataReader ExecuteReader(CommandBehavior behavior)
+        {
             using (NpgsqlCommand command = ToNpgsql())
-            using (NpgsqlDataReader reader = command.ExecuteReader())
+            using (NpgsqlDataReader reader = command.ExecuteReader(behavior))
                 return new OracleDataReader(reader.HasRows);
         }
     }
@@ -96,8 +102,11 @@ namespace System.Data.OracleClient
 
         public OracleDataAdapter(string selectCommandText, OracleConnection connection)
         {
+            SelectCommand = new OracleCommand(selectCommandText, connection);
             adapter = new NpgsqlDataAdapter(OracleSql.ToPostgres(selectCommandText), connection.Npgsql);
         }
+
+        public OracleCommand SelectCommand { get; private set; }
 
         public int Fill(DataSet dataSet, string srcTable)
         {

@@ -1,5 +1,6 @@
 using System;
 using System.ComponentModel;
+using System.Data;
 using System.Data.OracleClient;
 using System.Diagnostics;
 using System.IO;
@@ -90,6 +91,12 @@ insert into partytrn values
             typeof(Control).GetMethod(method, Hidden).Invoke(control, new object[] { e });
         }
 
+        // The state of the connection that DataAccess opened last.
+        static ConnectionState LastConnection()
+        {
+            return ((OracleConnection)typeof(DataAccess).GetField("conn", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null)).State;
+        }
+
         [Fact]
         public void DebtorsReportAgesOpenDebitsFirstInFirstOut()
         {
@@ -102,6 +109,7 @@ insert into partytrn values
             Assert.Equal("**Total", sheet.Cells[10, 1].Value);
             Assert.Equal(new object[] { 100.0, 150.0, 0.0, 500.0, 750.0 }, Row(sheet, 10, 8, 12));
             Assert.Equal(new[] { "Agent One", "" }, Form1.clntr.Select(client => client.SubName));
+            Assert.Equal(ConnectionState.Closed, LastConnection());
         }
 
         [Fact]
@@ -146,7 +154,12 @@ insert into partytrn values
                 Field(form, look[0]).Text = look[1];
                 Raise(Field(form, look[0]), "OnValidating", new CancelEventArgs());
                 Assert.Equal(new[] { look[3], look[4] }, new[] { Field(form, look[2]).Text, Field(form, look[0]).Text });
+                Assert.Equal(ConnectionState.Closed, LastConnection());
             }
+
+            form = new Form1("AGEING~NSE~" + Db + "~wrong~Co~31-12-2026~C1~~~N~1~N~ageing.xlsx~~DR");
+            Assert.ThrowsAny<Exception>(() => Raise(Field(form, "df3"), "OnValidating", new CancelEventArgs()));
+            Assert.Equal("C1", Field(form, "df3").Text);
         }
 
         [Fact]
@@ -166,7 +179,9 @@ insert into partytrn values
             DataAccess.Excutecomd("insert into agentmaster values ('A9', 'Nine')");
             Assert.True(DataAccess.Exist("select * from agentmaster where agentcode = 'A9'"));
             Assert.True(DataAccess.getrd("select * from agentmaster where agentcode = 'A9'").HasRows);
+            Assert.Equal(ConnectionState.Closed, LastConnection());
             DataAccess.insertupdate("update agentmaster set name = 'Ten' where agentcode = 'A10'", "insert into agentmaster values ('A10', 'Ten')");
+            Assert.Equal(ConnectionState.Closed, LastConnection());
             DataAccess.insertupdate("update agentmaster set name = 'Ten B' where agentcode = 'A10'", "insert into agentmaster values ('A10', 'Ten')");
             OracleCommand update = new OracleCommand("update agentmaster set name = 'Eleven' where agentcode = 'A11'", null);
             OracleCommand insert = new OracleCommand("insert into agentmaster values ('A11', 'Eleven')", null);
@@ -176,14 +191,18 @@ insert into partytrn values
             Assert.False(DataAccess.Exist("select * from agentmaster where agentcode = 'A9'"));
             Assert.Equal(new[] { "A1:Agent One", "A10:Ten B", "A11:Eleven" },
                 DataAccess.getTable("select * from agentmaster order by 1").Rows.Cast<System.Data.DataRow>().Select(row => row[0] + ":" + row[1]));
+            Assert.Equal(ConnectionState.Closed, LastConnection());
 
             for (int i = 0; i < 2; i++)
             {
                 DataAccess.CreateTable("select * from pg_tables where tablename = 'ageingnote'", "create table ageingnote (note varchar(10))");
+                Assert.Equal(ConnectionState.Closed, LastConnection());
                 DataAccess.insertDatainTable("select * from ageingnote where note = 'x'", "insert into ageingnote values ('x')");
+                Assert.Equal(ConnectionState.Closed, LastConnection());
             }
             Assert.Equal("1", DataAccess.getstrdata("select count(*) from ageingnote"));
             Assert.ThrowsAny<Exception>(() => DataAccess.Exist("select * from nowhere"));
+            Assert.Equal(ConnectionState.Closed, LastConnection());
         }
 
         [Fact]

@@ -54,6 +54,7 @@ namespace Excel
             catch (Exception ex)
             {
                 LogWriter.WriteLog(ex);
+                throw;
             }
             return conn;
         }
@@ -65,11 +66,14 @@ namespace Excel
            try
            {
                cmd1.ExecuteNonQuery();
-               cmd1.Connection.Close();
            }
            catch(Exception ex)
            {
                LogWriter.WriteLog(ex);
+           }
+           finally
+           {
+               cmd1.Connection.Close();
            }
        }
 
@@ -85,6 +89,7 @@ namespace Excel
 
              if (g == 0)
              {
+                 cmd1.Connection.Close();
                  cmd1 = new OracleCommand(cm1, GetConnection());
                  cmd1.ExecuteNonQuery();
              }
@@ -95,6 +100,10 @@ namespace Excel
            {
                LogWriter.WriteLog(ex);
            }
+           finally
+           {
+               cmd1.Connection.Close();
+           }
        }
       
        public static OracleDataReader getrd(string cm)
@@ -102,7 +111,7 @@ namespace Excel
             cm.Replace(";","");
            OracleConnection con = GetConnection();
             OracleCommand cmd = new OracleCommand(cm, con);
-            return cmd.ExecuteReader();
+            return cmd.ExecuteReader(CommandBehavior.CloseConnection);
         }
 
        public static void executeparam(ref OracleCommand _updcmd, ref OracleCommand _inscmd)
@@ -148,6 +157,10 @@ namespace Excel
            {
                LogWriter.WriteLog(ex);
            }
+           finally
+           {
+               cmd.SelectCommand.Connection.Close();
+           }
            return ds.Tables["table"];
        }
 
@@ -162,6 +175,7 @@ namespace Excel
                    ch.Replace(";","");
                    OracleDataAdapter cmd1 = new OracleDataAdapter(ch, GetConnection());
                    cmd1.Fill(ds1,"table"+i.ToString());
+                   cmd1.SelectCommand.Connection.Close();
                    i = i + 1;
                }
            }
@@ -180,12 +194,15 @@ namespace Excel
            OracleCommand cmd = new OracleCommand(cm,GetConnection());
            try
            {
-                s = cmd.ExecuteScalar().ToString();
-                cmd.Connection.Close();
+                s = Convert.ToString(cmd.ExecuteScalar());
            }
            catch (Exception ex)
            {
                LogWriter.WriteLog(ex);
+           }
+           finally
+           {
+               cmd.Connection.Close();
            }
                 return s;
        }
@@ -218,6 +235,7 @@ namespace Excel
 
                if (!rd.HasRows)
                {
+                   cmd1.Connection.Close();
                    cmd1 = new OracleCommand(cm1, GetConnection());
                    cmd1.ExecuteNonQuery();
                }
@@ -227,6 +245,10 @@ namespace Excel
            catch (Exception ex)
            {
                LogWriter.WriteLog(ex);
+           }
+           finally
+           {
+               cmd1.Connection.Close();
            }
        }
        
@@ -241,6 +263,7 @@ namespace Excel
 
                if (!rd.HasRows)
                {
+                   cmd1.Connection.Close();
                    cmd1 = new OracleCommand(cm1, GetConnection());
                    cmd1.ExecuteNonQuery();
                }
@@ -249,6 +272,10 @@ namespace Excel
            catch (Exception ex)
            {
                LogWriter.WriteLog(ex);
+           }
+           finally
+           {
+               cmd1.Connection.Close();
            }
        }
 
@@ -267,12 +294,15 @@ namespace Excel
                  {
                      check = true;
                  }
-                 cmd.Connection.Close();
 
              }
              catch(Exception ex)
              {
                  throw ex;
+             }
+             finally
+             {
+                 cmd.Connection.Close();
              }
              return check;
 
