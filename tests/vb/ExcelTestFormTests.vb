@@ -48,6 +48,13 @@ Public Class ExcelTestFormTests
         CType(form.Controls("Button2"), Button).PerformClick()
         Assert.Equal("42.5", form.Controls("Label3").Text)
         Assert.Equal("open", form.Controls("Label4").Text)
+
+        row.RemoveCell(row.GetCell(23))
+        Using stream As FileStream = File.Create(FileName)
+            book.Write(stream)
+        End Using
+        CType(form.Controls("Button2"), Button).PerformClick()
+        Assert.Equal("", form.Controls("Label4").Text)
         form.Close()
     End Sub
 End Class

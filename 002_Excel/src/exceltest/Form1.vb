@@ -25,9 +25,9 @@ Public Class Form1
         ' 23rd and 24th columns.
         Dim row As Infragistics.Excel.WorksheetRow = sht.Rows(1)
         Dim value1 As Infragistics.Excel.WorksheetCell = row.Cells(22)
-        Label3.Text = value1.Value.ToString()
+        Label3.Text = Convert.ToString(value1.Value)
         Dim value2 As Infragistics.Excel.WorksheetCell = row.Cells(23)
-        Label4.Text = value2.Value.ToString()
+        Label4.Text = Convert.ToString(value2.Value)
     End Sub
 End Class
 End Namespace
