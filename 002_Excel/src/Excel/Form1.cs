@@ -232,7 +232,7 @@ namespace Excel
                                     {
                                         if (p1 != null && p1.loc == _Loca)
                                         {
-                                            p.pl[i].amt = p.pl[i].amt + db;
+                                            p1.amt = p1.amt + db;
 
                                         }
                                     }
@@ -439,8 +439,8 @@ namespace Excel
 
         private void Form1_Load(object sender, EventArgs e)
         {          
-            dfMinDebit.ValidatingType = typeof(DateTime);
-            dfAsOnDate.ValidatingType = typeof(double);
+            dfMinDebit.ValidatingType = typeof(double);
+            dfAsOnDate.ValidatingType = typeof(DateTime);
 
             ExportReport(); this.RunSample1(new DirectoryInfo(Path.GetDirectoryName(Application.ExecutablePath)));
             this.Dispose();

@@ -18,7 +18,7 @@ namespace Excel.Logs
 
         private static string GetLogFileName()
         {
-            return GetLogPath() + @"\" + DateTime.Now.ToString("hhmmss") + ".log";
+            return GetLogPath() + @"\" + DateTime.Now.ToString("HHmmss") + ".log";
         }
 
         #region StatusEvent
@@ -60,8 +60,8 @@ namespace Excel.Logs
                     vsLogFileName = GetLogFileName();
                 }
                 fs = File.Open(vsLogFileName, FileMode.Append, FileAccess.Write);
-                sLine = DateTime.Now.ToString("dd-MM-yyyy hh:mm:ss") + "            " + sender.ToString() + "                    " + ex.Message +"         "+ ex.StackTrace + "\r\n";
-                bt = Encoding.ASCII.GetBytes(sLine);
+                sLine = DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss") + "            " + sender.ToString() + "                    " + ex.Message +"         "+ ex.StackTrace + "\r\n";
+                bt = Encoding.UTF8.GetBytes(sLine);
                 fs.Write(bt, 0, bt.Length);
                 fs.Close();
             }
@@ -110,8 +110,8 @@ namespace Excel.Logs
                     vsLogFileName = GetLogFileName();
                 }
                 fs = File.Open(vsLogFileName, FileMode.Append, FileAccess.Write);
-                sLine = DateTime.Now.ToString("dd-MM-yyyy hh:mm:ss") + "   " + ex + "\r" + "\n";
-                bt = Encoding.ASCII.GetBytes(sLine);
+                sLine = DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss") + "   " + ex + "\r" + "\n";
+                bt = Encoding.UTF8.GetBytes(sLine);
                 fs.Write(bt, 0, bt.Length);
                 fs.Close();
             }
@@ -126,8 +126,8 @@ namespace Excel.Logs
                     vsLogFileName = GetLogFileName();
                 }
                 fs = File.Open(vsLogFileName, FileMode.Append, FileAccess.Write);
-                sLine = DateTime.Now.ToString("dd-MM-yyyy hh:mm:ss") + "                    " + ex.Message + "         " + ex.StackTrace + "\r\n";
-                bt = Encoding.ASCII.GetBytes(sLine);
+                sLine = DateTime.Now.ToString("dd-MM-yyyy HH:mm:ss") + "                    " + ex.Message + "         " + ex.StackTrace + "\r\n";
+                bt = Encoding.UTF8.GetBytes(sLine);
                 fs.Write(bt, 0, bt.Length);
                 fs.Close();
             }
