@@ -54,7 +54,7 @@ namespace System.Data.OracleClient
 
         public OracleConnection Connection { get; set; }
 
-        private NpgsqlCommand ToNpgsql()
+        internal NpgsqlCommand ToNpgsql()
         {
             return new NpgsqlCommand(OracleSql.ToPostgres(commandText), Connection.Npgsql);
         }
@@ -103,7 +103,7 @@ namespace System.Data.OracleClient
         public OracleDataAdapter(string selectCommandText, OracleConnection connection)
         {
             SelectCommand = new OracleCommand(selectCommandText, connection);
-            adapter = new NpgsqlDataAdapter(OracleSql.ToPostgres(selectCommandText), connection.Npgsql);
+            adapter = new NpgsqlDataAdapter(SelectCommand.ToNpgsql());
         }
 
         public OracleCommand SelectCommand { get; private set; }
