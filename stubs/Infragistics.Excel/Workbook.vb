@@ -1,5 +1,5 @@
 ' Stand-in for Infragistics.Excel, which no registry serves: the members that
-' 002_Excel/src/exceltest/Form1.vb calls, handing on to NPOI, which reads Excel 97-2003 .xls workbooks.
+' ExcelTest/exceltest/Form1.vb calls, handing on to NPOI, which reads Excel 97-2003 .xls workbooks.
 ' The namespace is the project's root namespace, Infragistics.Excel.
 Imports System.IO
 Imports NPOI.HSSF.UserModel

@@ -1,5 +1,5 @@
 // Stand-in for System.Data.OracleClient: no Oracle server or client can be had here. Only the members that
-// 002_Excel/src/Excel (DataAccess, Form1) calls, handing on to PostgreSQL on this machine through Npgsql.
+// Excel (DataAccess, Form1) calls, handing on to PostgreSQL on this machine through Npgsql.
 // "Data Source" names the PostgreSQL database on localhost; User ID and Password go through.
 // The SQL is handed on as it is, but for Oracle's (+) outer-join marks, which become LEFT JOINs.
 using System.Collections.Generic;

@@ -11,4 +11,4 @@ select format('create role sysadm login') where not exists (select from pg_roles
 select format('alter role sysadm password %L', :'pw') \gexec
 select format('create database %I owner sysadm', :'db') where not exists (select from pg_database where datname = :'db') \gexec
 SQL
-PGOPTIONS="-c client_min_messages=warning" PGPASSWORD="$2" psql -q -v ON_ERROR_STOP=1 -h localhost -U sysadm -d "$1" -f "$here/oracle.sql" -f "$here/../../002_Excel/src/Excel/schema.sql"
+PGOPTIONS="-c client_min_messages=warning" PGPASSWORD="$2" psql -q -v ON_ERROR_STOP=1 -h localhost -U sysadm -d "$1" -f "$here/oracle.sql" -f "$here/../../Excel/schema.sql"

@@ -1,5 +1,5 @@
 // Stand-in for Syncfusion.XlsIO, which is served only with a paid licence key: the members that
-// 002_Excel/src/exceltest/Program.cs calls, handing on to EPPlus 4.5.3.3, which reads the workbook and its notes.
+// ExcelTest/exceltest/Program.cs calls, handing on to EPPlus 4.5.3.3, which reads the workbook and its notes.
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
