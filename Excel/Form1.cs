@@ -65,7 +65,7 @@ namespace Excel
         private void button1_Click(object sender, EventArgs e)
         {
             ExportReport();
-            MessageBox.Show(RunSample1(new DirectoryInfo(Path.GetDirectoryName(Application.ExecutablePath))));
+            MessageBox.Show(WriteReport(new DirectoryInfo(Path.GetDirectoryName(Application.ExecutablePath))));
         }
 
         public void ExportReport()
@@ -74,7 +74,7 @@ namespace Excel
             string brok = string.Empty;
             string group = string.Empty;
             string status = string.Empty;
-            string clientonly = string.Empty,clnt=string.Empty;
+            string clientonly = string.Empty;
             double minamt = 0.0,cr=0,db=0;
             DateTime dr;
 
@@ -174,7 +174,7 @@ namespace Excel
             {
                 d = new period();
                 d.seq = Convert.ToInt32(dr2["sno"].ToString());
-                d.iperid = Convert.ToInt32(dr2["iperiod"].ToString());
+                d.iperiod = Convert.ToInt32(dr2["iperiod"].ToString());
                 d.vperiod = dr2["period"].ToString();
                 cpr.Add(d);
             }
@@ -208,7 +208,6 @@ namespace Excel
 
                     cr = Convert.ToDouble(row["cr"].ToString());
                     db = 0.0;
-                    clnt = row["CLIENTID"].ToString();
                     int i = -1;
                     foreach (System.Data.DataRow rvc in row.GetChildRows(ds.Relations[0]))
                     {
@@ -222,15 +221,15 @@ namespace Excel
                         {
                             db = db - cr;
                             cr = 0;
-                            int _Loca = Getdata(dr);
+                            int loc = GetPeriod(dr);
 
                             if (p.pl != null)
                             {
-                                if (p.pl.Where(x => x != null && x.loc == _Loca).Count() > 0)
+                                if (p.pl.Where(x => x != null && x.loc == loc).Count() > 0)
                                 {
                                     foreach (pLocation p1 in p.pl)
                                     {
-                                        if (p1 != null && p1.loc == _Loca)
+                                        if (p1 != null && p1.loc == loc)
                                         {
                                             p1.amt = p1.amt + db;
 
@@ -242,7 +241,7 @@ namespace Excel
                                     i++;
                                     p.pl[i] = new pLocation();
                                     p.pl[i].amt = db;
-                                    p.pl[i].loc = _Loca;
+                                    p.pl[i].loc = loc;
                                 }
                             }
                             else
@@ -250,7 +249,7 @@ namespace Excel
                                 i++;
                                 p.pl[i] = new pLocation();
                                 p.pl[i].amt = db;
-                                p.pl[i].loc = _Loca;
+                                p.pl[i].loc = loc;
                             }
                         }
 
@@ -261,26 +260,24 @@ namespace Excel
         }
 
 
-        public static int Getdata(DateTime dt)
+        public static int GetPeriod(DateTime dt)
         {
-            int _gdate = asondate.Subtract(dt).Days;
-            int _r = cpr.Count;
+            int days = asondate.Subtract(dt).Days;
 
 
 
             foreach (period c in cpr)
             {
-                if (_gdate <= c.iperid)
+                if (days <= c.iperiod)
                 {
-                    _r = c.seq;
                     return c.seq;
                 }
             }
 
-            return _r;
+            return cpr.Count;
         }
 
-        public string RunSample1(DirectoryInfo outputDir)
+        public string WriteReport(DirectoryInfo outputDir)
         {
             FileInfo newFile = new FileInfo(outputDir.FullName + @"\" + Form1.Filename);
             if (newFile.Exists)
@@ -337,7 +334,7 @@ namespace Excel
 
                     myWorksheet.Cells[i, 1].Value = (i - 5);
                     myWorksheet.Cells[i, 2].Value = rc.SubCode;
-                    myWorksheet.Cells[i, 3].Value = ((DateTime)rc.OpDate).ToString("dd-MM-yyyy") ;
+                    myWorksheet.Cells[i, 3].Value = rc.OpDate.ToString("dd-MM-yyyy") ;
                     myWorksheet.Cells[i, 4].Value = rc.Clientid;
                     myWorksheet.Cells[i, 5].Value = rc.ClientName;
                     myWorksheet.Cells[i, 6].Value = rc.Status;
@@ -442,7 +439,7 @@ namespace Excel
             dfMinDebit.ValidatingType = typeof(double);
             dfAsOnDate.ValidatingType = typeof(DateTime);
 
-            ExportReport(); this.RunSample1(new DirectoryInfo(Path.GetDirectoryName(Application.ExecutablePath)));
+            ExportReport(); this.WriteReport(new DirectoryInfo(Path.GetDirectoryName(Application.ExecutablePath)));
             this.Dispose();
         }
 

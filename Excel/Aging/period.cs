@@ -5,7 +5,7 @@ namespace Excel.Aging
     public class period
     {
         public int seq { get; set; }
-        public int iperid { get; set; }
+        public int iperiod { get; set; }
         public String vperiod { get; set; }
     }
 }

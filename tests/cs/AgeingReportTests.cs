@@ -56,7 +56,7 @@ insert into partytrn values
         ExcelWorksheet Export(Form1 form)
         {
             form.ExportReport();
-            return new ExcelPackage(new FileInfo(form.RunSample1(new DirectoryInfo(dir)))).Workbook.Worksheets["Ageing"];
+            return new ExcelPackage(new FileInfo(form.WriteReport(new DirectoryInfo(dir)))).Workbook.Worksheets["Ageing"];
         }
 
         static object[] Row(ExcelWorksheet sheet, int row, int from, int to)
@@ -141,7 +141,7 @@ insert into partytrn values
         {
             Report("NSE", "~~~N~1~N", "DR").ExportReport();
             int[] days = { 0, 30, 31, 90, 91, 181, 400 };
-            Assert.Equal(new[] { 1, 1, 2, 3, 4, 4, 4 }, days.Select(age => Form1.Getdata(Form1.asondate.AddDays(-age))));
+            Assert.Equal(new[] { 1, 1, 2, 3, 4, 4, 4 }, days.Select(age => Form1.GetPeriod(Form1.asondate.AddDays(-age))));
         }
 
         [Fact]
