@@ -11,10 +11,9 @@ namespace ExcelTest {
             var worksheet = workbook.ActiveSheet;
 
             foreach (ICommentShape comment in worksheet.Comments) {
-                // Row and Column are the note's anchor cell, so Range[row, column] yields that
-                // single cell even when the variable name suggests a merged block.
-                var mergedRange = worksheet.Range[comment.Row, comment.Column];
-                Console.WriteLine($"Cell {mergedRange.AddressLocal} - actual comment: {comment.Text} - expected: {mergedRange.Number}");
+                // Row and Column are the note's anchor cell.
+                var cell = worksheet.Range[comment.Row, comment.Column];
+                Console.WriteLine($"Cell {cell.AddressLocal} - actual comment: {comment.Text} - expected: {cell.Number}");
             }
             Console.WriteLine();
             Console.WriteLine("Press any key to continue...");
