@@ -36,7 +36,7 @@ Public Class Log
     Private setdate As String = ""
     Dim File As System.IO.FileInfo
     Private buffer As Text.StringBuilder
-    Dim LAstTime As DateTime = Now().AddSeconds(-100)
+    Dim LastTime As DateTime = Now().AddSeconds(-100)
     Private LastLogMessage As String = ""
 
     Sub New()
@@ -147,11 +147,11 @@ Public Class Log
             End If
         End If
 
-        Dim builder As String = DataTime.ToString(TimeFormat) & DivChar & TypeStr & DivChar & Msg
-        If builder <> LastLogMessage Then
+        Dim line As String = DataTime.ToString(TimeFormat) & DivChar & TypeStr & DivChar & Msg
+        If line <> LastLogMessage Then
             CurCount += 1
-            buffer.AppendLine(builder)
-            LastLogMessage = builder
+            buffer.AppendLine(line)
+            LastLogMessage = line
 
             If buffer.Length > AutoFlushLength OrElse CurCount > AutoFlushCount Then
                 Flush()
